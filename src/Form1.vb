@@ -320,22 +320,10 @@ Public Class Form1
                         ' only when it changes. Every further row with the same number becomes
                         ' another element of the same record.
                         If pom_akt_brow.Trim <> (pom_TraNag_row(2) & "").trim Then
-                            ' The previous document is saved only when the next one starts, and
-                            ' only if the duplicate check returns an empty list. Otherwise that
-                            ' record is not saved.
+                            ' The previous document is saved when the next one starts, the last one
+                            ' after the loop.
                             If pom_akt_brow.Trim <> "" Then
-                                Try
-                                    Dim pom_duplikaty As String = Vat.SprawdzDuplikatVATEx(0)
-                                    If pom_duplikaty = "" Then
-                                        JK_OPT_Sesja.Save()
-                                        JK_Redukuj_Pamiec()
-                                    Else
-                                        dodajopis("#CBłąd generowania zapisu VAT! - duplikacja z dokumentem(ami): " & pom_duplikaty)
-                                    End If
-                                Catch ex As Exception
-                                    oo()
-                                    dodajopis("#CBłąd generowania zapisu VAT! - błąd kontroli duplikacji")
-                                End Try
+                                Zapisz_Vat(Vat)
                             End If
 
                             ' Each document gets a fresh session, so an unsaved record from the
@@ -444,6 +432,9 @@ Public Class Form1
                 End If
             Next
 
+            If pom_akt_brow.Trim <> "" Then
+                Zapisz_Vat(Vat)
+            End If
 
             Wylogowanie(Nothing, False)
 
@@ -452,6 +443,23 @@ Public Class Form1
         TSL_Status.Visible = True
         TSL_Status.Text = ""
 
+    End Sub
+
+    ' A document is saved only if the duplicate check returns an empty list. Otherwise that record
+    ' is not saved.
+    Private Sub Zapisz_Vat(ByVal Vat As CDNRVAT.VATClass)
+        Try
+            Dim pom_duplikaty As String = Vat.SprawdzDuplikatVATEx(0)
+            If pom_duplikaty = "" Then
+                JK_OPT_Sesja.Save()
+                JK_Redukuj_Pamiec()
+            Else
+                dodajopis("#CBłąd generowania zapisu VAT! - duplikacja z dokumentem(ami): " & pom_duplikaty)
+            End If
+        Catch ex As Exception
+            oo()
+            dodajopis("#CBłąd generowania zapisu VAT! - błąd kontroli duplikacji")
+        End Try
     End Sub
 
     Sub dodajopis(ByVal opis As String)

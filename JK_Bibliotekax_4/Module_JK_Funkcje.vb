@@ -1,0 +1,5 @@
+Public Module Module_JK_Funkcje
+    ' Nothing is to be done.
+    Public Sub oo()
+    End Sub
+End Module
