@@ -217,8 +217,12 @@ Public Class Form1
         ' A cancelled dialog leaves the name at "*.csv", so nothing is loaded.
         If OpenFileDialog1.FileName <> "*.csv" Then
             JK_Progres_Pokaz_Center_Form(Me, JK_Progres)
+            ' A schema.ini of the user's own in that folder is put back after loading.
+            Dim pom_schema_ini As String = OpenFileDialog1.FileName.Replace(OpenFileDialog1.SafeFileName, "") & "schema.ini"
+            Dim pom_schema_ini_uzytkownika As Byte() = Nothing
 
             Try
+                If IO.File.Exists(pom_schema_ini) Then pom_schema_ini_uzytkownika = IO.File.ReadAllBytes(pom_schema_ini)
                 '====================================================================================
                 '===================== Nakładka schema ini 
                 'ale to jest to!
@@ -251,20 +255,23 @@ Public Class Form1
                 Dim pom_connectionString As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & OpenFileDialog1.FileName.Replace(OpenFileDialog1.SafeFileName, "") & ";Extended Properties=""Text;HDR=No;IMEX=1;CharacterSet=65001"""
                 ' The demo version reads at most 10 rows.
                 Dim pom_cmd As String = "SELECT " & IIf(_Czy_Wersja_Demo, " TOP  10 ", "") & " * FROM [" & OpenFileDialog1.SafeFileName & "]   "
-                Dim cn As OleDbConnection = New System.Data.OleDb.OleDbConnection(pom_connectionString)
-                cn.Open()
+                Using cn As OleDbConnection = New System.Data.OleDb.OleDbConnection(pom_connectionString)
+                    cn.Open()
 
-                Dim cmd2 As New System.Data.OleDb.OleDbCommand(pom_cmd, cn)
+                    Using cmd2 As New System.Data.OleDb.OleDbCommand(pom_cmd, cn)
 
-                ' Data Adapter
-                Dim OleDbAdapter As New System.Data.OleDb.OleDbDataAdapter(cmd2)
+                        ' Data Adapter
+                        Using OleDbAdapter As New System.Data.OleDb.OleDbDataAdapter(cmd2)
 
-                OleDbAdapter.Fill(_DataTable)
-                OleDbAdapter.Dispose()
+                            OleDbAdapter.Fill(_DataTable)
+                            OleDbAdapter.Dispose()
+                        End Using
 
-                cmd2.Dispose()
-                cn.Close()
-                cn.Dispose()
+                        cmd2.Dispose()
+                    End Using
+                    cn.Close()
+                    cn.Dispose()
+                End Using
 
                 Try
                     ' The generated schema.ini is removed after loading. A failure to delete it is
@@ -285,6 +292,12 @@ Public Class Form1
                 JK_Komunikat(_Tlo.Czerwony, _Ikona.Wykrzyknik, "Błąd", ex.Message, "", _Button_Ikona.OK, "", Nothing, True, -1, DialogResult.OK, -1, "", Nothing, Nothing)
             End Try
 
+            Try
+                If Not IsNothing(pom_schema_ini_uzytkownika) Then IO.File.WriteAllBytes(pom_schema_ini, pom_schema_ini_uzytkownika)
+            Catch ex As Exception
+                oo()
+            End Try
+
             JK_Progres_Ukryj(JK_Progres)
 
 
@@ -300,6 +313,7 @@ Public Class Form1
             dodajopis("Liczba dokumentów do przeniesienia: " & _DataTable.Rows.Count & IIf(_Czy_Wersja_Demo, " - wersja DEMO przenosi max 10 dokumentów.", ""))
             Dim i As Integer = 0
             Dim pom_akt_brow As String = ""
+            Dim pom_blad As Boolean = False
 
             ' Columns used: F1 date, F2 document number, F3 name, F4–F9 address, F10 NIP, F12
             ' rate, F13 net, F14 VAT.
@@ -321,10 +335,11 @@ Public Class Form1
                         ' another element of the same record.
                         If pom_akt_brow.Trim <> (pom_TraNag_row(2) & "").trim Then
                             ' The previous document is saved when the next one starts, the last one
-                            ' after the loop.
-                            If pom_akt_brow.Trim <> "" Then
+                            ' after the loop, unless one of its rows failed.
+                            If pom_akt_brow.Trim <> "" And Not pom_blad Then
                                 Zapisz_Vat(Vat)
                             End If
+                            pom_blad = False
 
                             ' Each document gets a fresh session, so an unsaved record from the
                             ' previous one is not carried into it.
@@ -383,7 +398,7 @@ Public Class Form1
 
                             oo()
 
-                            Vat.Dokument = pom_TraNag_row(2) & "".Trim()
+                            Vat.Dokument = (pom_TraNag_row(2) & "").Trim()
 
                             pom_akt_brow = Vat.Dokument.Trim
 
@@ -422,6 +437,7 @@ Public Class Form1
                         _pom_VATElement.VAT = pom_TraNag_row(14).ToString.Replace(".", ",")
 
                     Catch ex As Exception
+                        pom_blad = True
                         If Not IsNothing(ex.InnerException) Then
                             dodajopis("#CBłąd generowania zapisu VAT! " & vbNewLine & ex.Message & vbNewLine & ex.InnerException.Message)
                         Else
@@ -432,7 +448,7 @@ Public Class Form1
                 End If
             Next
 
-            If pom_akt_brow.Trim <> "" Then
+            If pom_akt_brow.Trim <> "" And Not pom_blad Then
                 Zapisz_Vat(Vat)
             End If
 

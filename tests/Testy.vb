@@ -171,12 +171,16 @@ Public Class Testy
         Dim okno As Form1 = Otworz_Form1()
         Dim dane As CDNBase.Dane_Firmy = Importuj(okno, Zapisz_CSV(
             "1,2026-12-01,FV/3,Zły NIP,,,,,,,123-456-78-90,,23,-10.00,-2.30",
+            "3,2026-12-01,FV/35,Jan Nowak,,,,,,,,,23,100,23",
+            "4,2026-12-01,FV/35,Jan Nowak,,,,,,,,,23,1O0,23",
             "2,2026-12-01,FV/4,Jan Kowalski,Krótka,3,,00-002,Kraków,,,,8,20,1.60"))
         Dim fv3 As CDNRVAT.VATClass = dane.RejestryVat.Single(Function(v) v.Dokument = "FV/3")
         Assert.Equal({1, 1}, {fv3.Korekta, fv3.Podmiot.Finalny})
         Assert.Matches("^[0-9]{15,}$", fv3.Podmiot.Akronim)
         Dim fv4 As CDNRVAT.VATClass = dane.RejestryVat.Single(Function(v) v.Dokument = "FV/4")
         Assert.Equal({"!NIEOKREŚLONY!", "Jan Kowalski", "Kraków"}, {fv4.Podmiot.Akronim, fv4.Podmiot.Nazwa1, fv4.PodAdres.Miasto})
+        ' A document with an unreadable amount in one of its rows is not saved at all.
+        Assert.DoesNotContain(dane.RejestryVat, Function(v) v.Dokument = "FV/35")
 
         Rejestr_Zapisz(Opcja, "Tak", False)
         Try

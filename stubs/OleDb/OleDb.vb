@@ -2,6 +2,8 @@
 ' where the OS is not Windows, these classes take the place of System.Data's of the same names.
 Namespace Global.System.Data.OleDb
     Public Class OleDbConnection
+        Implements IDisposable
+
         Private ReadOnly Ustawienia As String
 
         Public Sub New(ByVal connectionString As String)
@@ -19,11 +21,13 @@ Namespace Global.System.Data.OleDb
         Public Sub Close()
         End Sub
 
-        Public Sub Dispose()
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
     Public Class OleDbCommand
+        Implements IDisposable
+
         Friend ReadOnly Sql As String, Polaczenie As OleDbConnection
 
         Public Sub New(ByVal sql As String, ByVal polaczenie As OleDbConnection)
@@ -31,11 +35,13 @@ Namespace Global.System.Data.OleDb
             Me.Polaczenie = polaczenie
         End Sub
 
-        Public Sub Dispose()
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 
     Public Class OleDbDataAdapter
+        Implements IDisposable
+
         Private ReadOnly Polecenie As OleDbCommand
 
         Public Sub New(ByVal polecenie As OleDbCommand)
@@ -68,7 +74,7 @@ Namespace Global.System.Data.OleDb
             Next
         End Sub
 
-        Public Sub Dispose()
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 End Namespace
