@@ -87,9 +87,7 @@ Public Class Form1
     End Sub
     Function Dodaj_KNT(ByVal pom_tab_TraNag_row As DataRow) As CDNHeal.Kontrahent
 
-        Dim rKontrahent_KNT As CDNHeal.Kontrahent = New CDNHeal.KontrahentClass
-
-        rKontrahent_KNT = Nothing
+        Dim rKontrahent_KNT As CDNHeal.Kontrahent = Nothing
 
         ' The key must match the option registered in the constructor. Only "TAK", in any case,
         ' forces the shared customer.

@@ -13,10 +13,6 @@ Namespace CDNHeal
         Public Property NumerNIP As New NumerNIP
     End Class
 
-    Public Class KontrahentClass
-        Inherits Kontrahent
-    End Class
-
     Public Class Adres
         Public Property Ulica As String
         Public Property NrDomu As String
