@@ -139,22 +139,22 @@ Public Class Form1
 
                 ' The name is split into three 50-character parts. Example: a 120-character name
                 ' gives parts of 50, 50 and 20 characters, and anything past 150 is cut off.
-                rKontrahent_KNT.Nazwa1 = Mid((pom_tab_TraNag_row(3) & "").ToString, 1, 50)
-                rKontrahent_KNT.Nazwa2 = Mid((pom_tab_TraNag_row(3) & "").ToString, 51, 50)
-                rKontrahent_KNT.Nazwa3 = Mid((pom_tab_TraNag_row(3) & "").ToString, 101, 50)
-                rKontrahent_KNT.Adres.Ulica = (pom_tab_TraNag_row(4) & "").ToString & ""
-                rKontrahent_KNT.Adres.NrDomu = (pom_tab_TraNag_row(5) & "").ToString & ""
-                rKontrahent_KNT.Adres.NrLokalu = (pom_tab_TraNag_row(6) & "").ToString & ""
-                rKontrahent_KNT.Adres.KodPocztowyZKreska = (pom_tab_TraNag_row(7) & "").ToString
-                rKontrahent_KNT.Adres.Miasto = (pom_tab_TraNag_row(8) & "").ToString
-                rKontrahent_KNT.Adres.Kraj = (pom_tab_TraNag_row(9) & "").ToString
+                rKontrahent_KNT.Nazwa1 = Mid(pom_tab_TraNag_row(3) & "", 1, 50)
+                rKontrahent_KNT.Nazwa2 = Mid(pom_tab_TraNag_row(3) & "", 51, 50)
+                rKontrahent_KNT.Nazwa3 = Mid(pom_tab_TraNag_row(3) & "", 101, 50)
+                rKontrahent_KNT.Adres.Ulica = pom_tab_TraNag_row(4) & ""
+                rKontrahent_KNT.Adres.NrDomu = pom_tab_TraNag_row(5) & ""
+                rKontrahent_KNT.Adres.NrLokalu = pom_tab_TraNag_row(6) & ""
+                rKontrahent_KNT.Adres.KodPocztowyZKreska = pom_tab_TraNag_row(7) & ""
+                rKontrahent_KNT.Adres.Miasto = pom_tab_TraNag_row(8) & ""
+                rKontrahent_KNT.Adres.Kraj = pom_tab_TraNag_row(9) & ""
                 sesja_KNT.Save()
-                Form_Status_Dodaj_Opis("#PDodano kontrahenta: " & (pom_tab_TraNag_row(3) & "").ToString, False, "", False, False)
+                Form_Status_Dodaj_Opis("#PDodano kontrahenta: " & pom_tab_TraNag_row(3), False, "", False, False)
                 ' The customer is reloaded by its code so the caller gets the stored object.
                 rKontrahent_KNT = sesja_KNT.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='" & rKontrahent_KNT.Akronim & "'")
             Catch ex As Exception
                 ' Any failure while creating falls back to the shared !NIEOKREŚLONY! customer.
-                Form_Status_Dodaj_Opis("#PBłąd dodawania kontrahenta: " & (pom_tab_TraNag_row(3) & "").ToString & "|Użyję kontrahenta: !NIEOKREŚLONY!", False, "", False, False)
+                Form_Status_Dodaj_Opis("#PBłąd dodawania kontrahenta: " & pom_tab_TraNag_row(3) & "|Użyję kontrahenta: !NIEOKREŚLONY!", False, "", False, False)
                 rKontrahent_KNT = Uzyj_KNT_Nieokreslony(rKontrahent_KNT, pom_tab_TraNag_row)
             End Try
         End If
@@ -168,15 +168,15 @@ Public Class Form1
         rKontrahent_KNT = sesja_KNT.CreateObject("CDN.Kontrahenci").Item("Knt_Kod='!NIEOKREŚLONY!'")
 
         rKontrahent_KNT.NipE = pom_tab_TraNag_row(10).ToString().Replace(" ", "").Replace("-", "").Trim
-        rKontrahent_KNT.Nazwa1 = Mid((pom_tab_TraNag_row(3) & "").ToString, 1, 50)
-        rKontrahent_KNT.Nazwa2 = Mid((pom_tab_TraNag_row(3) & "").ToString, 51, 50)
-        rKontrahent_KNT.Nazwa3 = Mid((pom_tab_TraNag_row(3) & "").ToString, 101, 50)
-        rKontrahent_KNT.Adres.Ulica = (pom_tab_TraNag_row(4) & "").ToString & ""
-        rKontrahent_KNT.Adres.NrDomu = (pom_tab_TraNag_row(5) & "").ToString & ""
-        rKontrahent_KNT.Adres.NrLokalu = (pom_tab_TraNag_row(6) & "").ToString & ""
-        rKontrahent_KNT.Adres.KodPocztowyZKreska = (pom_tab_TraNag_row(7) & "").ToString
-        rKontrahent_KNT.Adres.Miasto = (pom_tab_TraNag_row(8) & "").ToString
-        rKontrahent_KNT.Adres.Kraj = (pom_tab_TraNag_row(9) & "").ToString
+        rKontrahent_KNT.Nazwa1 = Mid(pom_tab_TraNag_row(3) & "", 1, 50)
+        rKontrahent_KNT.Nazwa2 = Mid(pom_tab_TraNag_row(3) & "", 51, 50)
+        rKontrahent_KNT.Nazwa3 = Mid(pom_tab_TraNag_row(3) & "", 101, 50)
+        rKontrahent_KNT.Adres.Ulica = pom_tab_TraNag_row(4) & ""
+        rKontrahent_KNT.Adres.NrDomu = pom_tab_TraNag_row(5) & ""
+        rKontrahent_KNT.Adres.NrLokalu = pom_tab_TraNag_row(6) & ""
+        rKontrahent_KNT.Adres.KodPocztowyZKreska = pom_tab_TraNag_row(7) & ""
+        rKontrahent_KNT.Adres.Miasto = pom_tab_TraNag_row(8) & ""
+        rKontrahent_KNT.Adres.Kraj = pom_tab_TraNag_row(9) & ""
 
         Return rKontrahent_KNT
     End Function
