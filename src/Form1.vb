@@ -310,7 +310,7 @@ Public Class Form1
         If _DataTable.Rows.Count > 0 Then
             dodajopis("Liczba dokumentów do przeniesienia: " & _DataTable.Rows.Count & IIf(_Czy_Wersja_Demo, " - wersja DEMO przenosi max 10 dokumentów.", ""))
             Dim i As Integer = 0
-            Dim pom_akt_brow As String = ""
+            Dim pom_akt_dokument As String = ""
             Dim pom_blad As Boolean = False
 
             ' Columns used: F1 date, F2 document number, F3 name, F4–F9 address, F10 NIP, F12
@@ -331,10 +331,10 @@ Public Class Form1
                         ' Rows of one invoice share the number in F2, so a new VAT header is built
                         ' only when it changes. Every further row with the same number becomes
                         ' another element of the same record.
-                        If pom_akt_brow.Trim <> (pom_TraNag_row(2) & "").trim Then
+                        If pom_akt_dokument.Trim <> (pom_TraNag_row(2) & "").trim Then
                             ' The previous document is saved when the next one starts, the last one
                             ' after the loop, unless one of its rows failed.
-                            If pom_akt_brow.Trim <> "" And Not pom_blad Then
+                            If pom_akt_dokument.Trim <> "" And Not pom_blad Then
                                 Zapisz_Vat(Vat)
                             End If
                             pom_blad = False
@@ -398,7 +398,7 @@ Public Class Form1
 
                             Vat.Dokument = (pom_TraNag_row(2) & "").Trim()
 
-                            pom_akt_brow = Vat.Dokument.Trim
+                            pom_akt_dokument = Vat.Dokument.Trim
 
                             Vat.Typ = 2
                             Vat.Rejestr = "SPRZEDAŻ"
@@ -446,7 +446,7 @@ Public Class Form1
                 End If
             Next
 
-            If pom_akt_brow.Trim <> "" And Not pom_blad Then
+            If pom_akt_dokument.Trim <> "" And Not pom_blad Then
                 Zapisz_Vat(Vat)
             End If
 
